@@ -32,10 +32,11 @@ Public Class ProcessTaskMonthEndTests
     Sub GetDateRange_WithoutADateSnapsBackToAFriday()
         Dim fridayOnOrBefore = Function(d As Date) d.AddDays(-((CInt(d.DayOfWeek) + 2) Mod 7))
         Dim weekFriday = fridayOnOrBefore(Today.AddDays(-7))
-        Dim monthEndFriday = fridayOnOrBefore(New Date(Today.Year, Today.Month, 1).AddDays(-1))
+        Dim firstOfMonth = New Date(Today.Year, Today.Month, 1)
+        Dim monthEndFriday = fridayOnOrBefore(firstOfMonth.AddDays(-1))
 
         Assert.Equal(New DateRange(weekFriday, weekFriday.AddDays(7)), _task.GetDateRange(Nothing, False, False))
-        Assert.Equal(New DateRange(monthEndFriday, New Date(Today.Year, Today.Month, 1)), _task.GetDateRange(Nothing, True, True))
+        Assert.Equal(New DateRange(monthEndFriday, firstOfMonth), _task.GetDateRange(Nothing, True, True))
         Assert.Equal(New DateRange(monthEndFriday.AddDays(-6), monthEndFriday.AddDays(1)), _task.GetDateRange(Nothing, True, False))
     End Sub
 
