@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 
 Friend Class CircuitLoader
-    Implements ICircuitLoader
+    Implements ICircuitLoader, IDisposable
 
     ''' <summary>
     ''' DISTINCT covers all three columns, so one code with two names or accounts appears twice.
@@ -32,4 +32,8 @@ Friend Class CircuitLoader
         ' Fully read before returning, so callers can enumerate it more than once.
         Return circuits
     End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _dbEngine.Dispose()
+    End Sub
 End Class

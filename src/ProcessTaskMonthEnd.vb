@@ -8,11 +8,12 @@ Public MustInherit Class ProcessTaskMonthEnd
     Inherits ProcessTask
 
     ''' <summary>
-    ''' Opens a new DCEngine on every call.
+    ''' Opens a new DCEngine on every call, and disposes it before returning.
     ''' </summary>
     Public Function LoadCircuits(connectionInfo As Vista.Data.ConnectionInfo) As IEnumerable(Of Circuit)
-        Dim loader = New CircuitLoader(connectionInfo)
-        Return loader.LoadCircuits()
+        Using loader = New CircuitLoader(connectionInfo)
+            Return loader.LoadCircuits()
+        End Using
     End Function
     Public Function GetDateRange(startDate As DateTime?, runningInMonthEndMode As Boolean, useCurrentMonth As Boolean) As DateRange
         Dim loader = New DateRangeLoader()
