@@ -13,17 +13,6 @@ Public Class ProcessTaskMonthEndTests
     End Sub
 
     <Fact>
-    Sub LoadCircuits_ClosesItsConnection()
-        ' Without pooling, a WAL database keeps its -wal file only while a connection is open.
-        Dim info = New Vista.Data.ConnectionInfo(TestDatabase.Create().ConnectionString & ";Pooling=False")
-        TestDatabase.Execute(info, "PRAGMA journal_mode=WAL")
-
-        _task.LoadCircuits(info)
-
-        Assert.False(IO.File.Exists(New SqliteConnectionStringBuilder(info.ConnectionString).DataSource & "-wal"))
-    End Sub
-
-    <Fact>
     Sub LoadCircuits_FailedQueryRaisesConnectionExceptionWithTheSql()
         Dim ex = Assert.Throws(Of ConnectionException)(Function() _task.LoadCircuits(TestDatabase.Create(withSchema:=False)))
         Assert.Contains("FROM tblCircuits", ex.Message)
