@@ -3,48 +3,45 @@ Imports System.Globalization
 Friend Class DateRangeLoader
     Implements IDateRangeLoader
 
-    ''' <summary>
-    ''' The local finishDate becomes the returned StartDate, and startDate becomes EndDate.
-    ''' </summary>
     Public Function GetDateRange(parameterDate As DateTime?, runningInMonthEndMode As Boolean, useCurrentMonth As Boolean) As DateRange Implements IDateRangeLoader.GetDateRange
-        Dim startDate = DateTime.MinValue
-        Dim finishDate = If(parameterDate Is Nothing, DateTime.MinValue, parameterDate.Value)
-        If finishDate = DateTime.MinValue Then
+        Dim endDate = DateTime.MinValue
+        Dim startDate = If(parameterDate Is Nothing, DateTime.MinValue, parameterDate.Value)
+        If startDate = DateTime.MinValue Then
             ' The reference date is snapped back to the Friday on or before it. Wednesday (3) goes
             ' back 5, Saturday (6) back 1, Sunday (0) back 2. Snapping back at most six days from
             ' a month's last day keeps that Friday in the same month.
             Dim referenceDate = If(runningInMonthEndMode, GetEndDateOfMonth(Now.Date.AddMonths(-1)), Now.Date.AddDays(-7))
             Dim dayOfWeek = CInt(referenceDate.DayOfWeek)
             If dayOfWeek >= 5 Then
-                finishDate = referenceDate.AddDays(-(dayOfWeek - 5)) 'last friday
+                startDate = referenceDate.AddDays(-(dayOfWeek - 5)) 'last friday
             Else
-                finishDate = referenceDate.AddDays(-(dayOfWeek + 2)) 'prev. friday
+                startDate = referenceDate.AddDays(-(dayOfWeek + 2)) 'prev. friday
             End If
         End If
         If runningInMonthEndMode Then
             If useCurrentMonth Then
                 ' Runs from that Friday to the first day of the following month, a span of 1 to 7
                 ' days.
-                startDate = GetEndDateOfMonth(finishDate).AddDays(1)
+                endDate = GetEndDateOfMonth(startDate).AddDays(1)
             Else
                 If parameterDate Is Nothing Then
                     ' With no parameter, this gives the Saturday after the Friday and a range from
                     ' the previous Saturday.
-                    startDate = finishDate.AddDays(1)
+                    endDate = startDate.AddDays(1)
                 Else
                     ' With a parameter, the range is the 7 days before the first of the
                     ' parameter's month.
-                    startDate = GetEndDateOfMonth(finishDate.AddMonths(-1)).AddDays(1)
+                    endDate = GetEndDateOfMonth(startDate.AddMonths(-1)).AddDays(1)
                 End If
-                finishDate = startDate.AddDays(-7)
+                startDate = endDate.AddDays(-7)
             End If
         Else
             ' Weekly mode always spans exactly 7 days, starting on the Friday or on the given
             ' date.
-            startDate = finishDate.AddDays(7)
+            endDate = startDate.AddDays(7)
         End If
 
-        Return New DateRange(finishDate, startDate)
+        Return New DateRange(startDate, endDate)
     End Function
 
     Public Function GetEndDateOfMonth(startDate As DateTime) As DateTime Implements IDateRangeLoader.GetEndDateOfMonth
