@@ -12,8 +12,8 @@ Friend Class DateRangeLoader
             ' a month's last day keeps that Friday in the same month.
             Dim referenceDate = If(runningInMonthEndMode, GetEndDateOfMonth(Now.Date.AddMonths(-1)), Now.Date.AddDays(-7))
             Dim dayOfWeek = CInt(referenceDate.DayOfWeek)
-            If dayOfWeek >= 5 Then
-                startDate = referenceDate.AddDays(-(dayOfWeek - 5)) 'last friday
+            If dayOfWeek >= System.DayOfWeek.Friday Then
+                startDate = referenceDate.AddDays(-(dayOfWeek - System.DayOfWeek.Friday)) 'last friday
             Else
                 startDate = referenceDate.AddDays(-(dayOfWeek + 2)) 'prev. friday
             End If
@@ -46,13 +46,11 @@ Friend Class DateRangeLoader
 
     Public Function GetEndDateOfMonth(startDate As DateTime) As DateTime Implements IDateRangeLoader.GetEndDateOfMonth
         ' Drops the time of day and allows for leap years: February of a leap year gives the 29th.
-        Dim dtFinish = New DateTime(startDate.Year, startDate.Month, DateTime.DaysInMonth(startDate.Year, startDate.Month))
-        Return dtFinish
+        Return New DateTime(startDate.Year, startDate.Month, DateTime.DaysInMonth(startDate.Year, startDate.Month))
     End Function
 
     Public Function ParseSelectedDate(format As String, selectedDate As String) As DateTime? Implements IDateRangeLoader.ParseSelectedDate
-        Dim dtFinish As DateTime
-        Dim invariantCulture = CultureInfo.InvariantCulture
+        Dim parsedDate As DateTime
 
         ' selectedDate must not be Nothing, because Trim is called on it. A blank value gives
         ' Nothing.
@@ -60,8 +58,8 @@ Friend Class DateRangeLoader
             Return Nothing
         End If
         ' Exact format with the invariant culture. A mismatch returns Nothing instead of throwing.
-        If DateTime.TryParseExact(selectedDate, format, invariantCulture, DateTimeStyles.None, dtFinish) Then
-            Return dtFinish
+        If DateTime.TryParseExact(selectedDate, format, CultureInfo.InvariantCulture, DateTimeStyles.None, parsedDate) Then
+            Return parsedDate
         End If
         Return Nothing
     End Function
