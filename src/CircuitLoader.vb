@@ -23,10 +23,9 @@ Friend Class CircuitLoader
         End If
 
         While dclist.MoveNext()
-            Dim circuit As Circuit = New Circuit(CStr(dclist.FieldValueNoNull("Circ_strCode", "")),
-                                                 CStr(dclist.FieldValueNoNull("Circ_strName", "")),
-                                                 CStr(dclist.FieldValueNoNull("Circ_strAccountCode", "")))
-            circuits.Add(circuit)
+            circuits.Add(New Circuit(CStr(dclist.FieldValueNoNull("Circ_strCode", "")),
+                                     CStr(dclist.FieldValueNoNull("Circ_strName", "")),
+                                     CStr(dclist.FieldValueNoNull("Circ_strAccountCode", ""))))
         End While
 
         ' Fully read before returning, so callers can enumerate it more than once.

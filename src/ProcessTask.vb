@@ -37,14 +37,8 @@ Public MustInherit Class ProcessTask
     ''' </summary>
     Public ReadOnly Property Properties() As Hashtable
         Get
-            If mhashProps Is Nothing Then
-                Return Nothing
-            Else
-                Return mhashProps
-            End If
-
+            Return mhashProps
         End Get
-
     End Property
     ''' <summary>
     ''' PropertyName must not be Nothing. ToUpper is called before the table lookup.
